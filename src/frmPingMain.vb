@@ -3,7 +3,6 @@ Imports ixroRia.basCommForm
 Imports ixroRia.basFile
 Imports ixroRia.basExcel
 Imports ixroRia.basPing
-Imports System.Windows.Forms.ListBox
 Imports System.IO
 Imports System.Text
 
@@ -149,8 +148,8 @@ Public Class frmPingMain
                 TxtIP1.Focus()
             End If
 
-            '--タイマーが実行中ならStopボタンOFF
-            CmdStart.Enabled = Not (ChkTimer.Checked)
+            '--タイマーが実行中ならStopボタンOFF(接続できなければOFFのまま)
+            CmdStart.Enabled = Not (ChkTimer.Checked) And pRetVal = eRetCode.ok
 
             ' タイマー実行ONで起動
             If ChkStartUp.Checked And ChkTimer.Checked Then
