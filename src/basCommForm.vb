@@ -28,16 +28,19 @@ Module basCommForm
     End Sub
 
     ''' <summary>
-    ''' Keeps the form's layout in the settings folder on close and restores it on load, each
-    ''' part where its flag is set. Only the window state is kept by this program.
+    ''' Keeps the form's settings in the settings folder on close and restores them on load, each
+    ''' part where its flag is set. bolWindowState keeps the window's place, size and state; a
+    ''' minimized window is kept as Normal, so the next start shows the window.
     ''' </summary>
     Public Sub pGetSaveFormSetting(ByVal bolGetSave As eGetSave, ByVal objForm As Form _
-                                 , ByVal bolLocation As Boolean, ByVal bolSize As Boolean _
-                                 , ByVal bolWindowState As Boolean, ByVal bolFont As Boolean _
-                                 , ByVal bolColor As Boolean, ByVal bolTopMost As Boolean)
+                                 , ByVal bolControlText As Boolean, ByVal bolGridColumn As Boolean _
+                                 , ByVal bolWindowState As Boolean, ByVal bolSplitter As Boolean _
+                                 , ByVal bolFont As Boolean, ByVal bolTopMost As Boolean)
         Dim strRoute As String = pGetPath2GalratecAppSettingExeRoute()
         Dim strPath As String = pAdd_PathFile(strRoute, pGetApp2RouteExecuteName() & "_" & objForm.Name & "_form.ini")
+        Dim objConverter As New RectangleConverter
         Dim strLine As String
+        Dim intPos As Integer
 
         If Not bolWindowState Then Exit Sub
 
@@ -45,20 +48,25 @@ Module basCommForm
             If bolGetSave = eGetSave.eGet Then
                 If System.IO.File.Exists(strPath) Then
                     For Each strLine In System.IO.File.ReadAllLines(strPath)
-                        If strLine.StartsWith("WINDOWSTATE:") Then
-                            objForm.WindowState = [Enum].Parse(GetType(FormWindowState), Mid(strLine, 13))
-                        End If
+                        intPos = InStr(strLine, ":")
+                        Select Case Left(strLine, intPos)
+                            Case "BOUNDS:"
+                                objForm.StartPosition = FormStartPosition.Manual
+                                objForm.Bounds = objConverter.ConvertFromInvariantString(Mid(strLine, intPos + 1))
+                            Case "WINDOWSTATE:"
+                                objForm.WindowState = [Enum].Parse(GetType(FormWindowState), Mid(strLine, intPos + 1))
+                        End Select
                     Next
                 End If
             Else
                 Call pCreateFolder(strRoute)
-                ' A minimized window is kept as Normal, so the next start shows the window.
-                If objForm.WindowState = FormWindowState.Minimized Then
-                    strLine = FormWindowState.Normal.ToString()
+                If objForm.WindowState = FormWindowState.Normal Then
+                    strLine = objConverter.ConvertToInvariantString(objForm.Bounds)
                 Else
-                    strLine = objForm.WindowState.ToString()
+                    strLine = objConverter.ConvertToInvariantString(objForm.RestoreBounds)
                 End If
-                System.IO.File.WriteAllText(strPath, "WINDOWSTATE:" & strLine & vbCrLf)
+                System.IO.File.WriteAllLines(strPath, {"BOUNDS:" & strLine, _
+                    "WINDOWSTATE:" & If(objForm.WindowState = FormWindowState.Minimized, FormWindowState.Normal, objForm.WindowState).ToString()})
             End If
         Catch ex As Exception
         End Try

@@ -154,9 +154,10 @@ Public Class frmPingMain
             ' タイマー実行ONで起動
             If ChkStartUp.Checked And ChkTimer.Checked Then
                 ' DoEvents lets the pending paint and layout messages run before the form is
-                ' minimized.
+                ' minimized. Under Mono the window manager maps the window after Shown, so the
+                ' minimize is posted to run after that.
                 Application.DoEvents()
-                Me.WindowState = FormWindowState.Minimized
+                Me.BeginInvoke(Sub() Me.WindowState = FormWindowState.Minimized)
             End If
 
             '-----------------------------------
@@ -690,7 +691,7 @@ Public Class frmPingMain
         Try
 
             ' データグリッドの初期化
-            objGrid.DataSource = ""
+            objGrid.DataSource = Nothing
             If objGrid.Rows.Count > 0 Then objGrid.Rows.Clear()
             If objGrid.Columns.Count > 0 Then objGrid.Columns.Clear()
 
@@ -814,7 +815,7 @@ Public Class frmPingMain
 
         Try
 
-            objGrid.DataSource = ""
+            objGrid.DataSource = Nothing
             If objGrid.Rows.Count > 0 Then objGrid.Rows.Clear()
             If objGrid.Columns.Count > 0 Then objGrid.Columns.Clear()
 
@@ -929,7 +930,7 @@ Public Class frmPingMain
 
         Try
 
-            objGrid.DataSource = ""
+            objGrid.DataSource = Nothing
             If objGrid.Rows.Count > 0 Then objGrid.Rows.Clear()
             If objGrid.Columns.Count > 0 Then objGrid.Columns.Clear()
 
@@ -1421,7 +1422,7 @@ Public Class frmPingMain
                 DataGridViewContentAlignment.MiddleLeft
 
             '--グリッドサイズの自動調整ロック
-            objGrid.DataSource = ""
+            objGrid.DataSource = Nothing
             objGrid.AutoSizeColumnsMode = _
                 DataGridViewAutoSizeColumnsMode.None
             objGrid.AutoSizeRowsMode = _

@@ -651,7 +651,7 @@ Namespace Microsoft.Office.Interop.Excel
             End Set
         End Property
 
-        ' True merges the range. False is kept only (there is nothing to undo on a fresh range).
+        ' True merges the range; False is only kept (it does not unmerge).
         Public Property MergeCells As Object
             Get
                 Return mMerge

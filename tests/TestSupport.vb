@@ -92,6 +92,13 @@ Friend Module TestSupport
         Return strText
     End Function
 
+    ''' <summary>
+    ''' Runs the action, which must show no message box: one that it shows is answered OK and fails.
+    ''' </summary>
+    Friend Sub NoMessage(objAction As Action)
+        Assert.Null(Answer("OK", objAction))
+    End Sub
+
     Friend Function Query(strSQL As String) As DataTable
         Dim tb As New DataTable
         Dim da As New OleDb.OleDbDataAdapter(strSQL, pDBConn)
