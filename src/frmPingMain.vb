@@ -95,6 +95,9 @@ Public Class frmPingMain
 
         '--タイマー
         objTimer.Interval = 100 'ms
+
+        '--画面配置(Monoではフォントの自動スケールが初回のResizeの後に入るため、やり直す)
+        frmFileList_Resize(Me, EventArgs.Empty)
     End Sub
 
 
