@@ -31,6 +31,8 @@ Public Class StartTests
             Assert.Equal(1, frm.LstLog.Items.Count)
             Assert.StartsWith(Format(Now.AddDays(-2), "yyyy/MM/dd"), frm.LstLog.Items(0).ToString())
             Assert.False(frm.lblMessage.Visible)
+            ' Laid out for the window as it opens: Close at the right edge.
+            Assert.Equal(frm.ClientSize.Width - frm.CmdClose.Width - frm.PanBody.Left, frm.CmdClose.Left)
             Assert.True(frm.CmdStart.Enabled AndAlso frm.CmdAdd.Enabled AndAlso frm.CmdFind.Enabled)
         Finally
             CloseForm(frm)
