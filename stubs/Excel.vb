@@ -287,11 +287,9 @@ Namespace Microsoft.Office.Interop.Excel
         Friend Sub New(props As XLWorkbookProperties, propName As String)
             mProps = props : Name = propName
             Select Case propName.ToLowerInvariant()
-                Case "title", "subject", "author", "keywords", "comments", "category", "company", "manager"
+                Case "title", "subject", "author", "comments", "category", "company"
                     mMember = propName
                 Case "last author" : mMember = "LastModifiedBy"
-                Case "creation date" : mMember = "Created"
-                Case "last save time" : mMember = "Modified"
                 Case Else : Throw New ArgumentException("Unknown document property: " & propName)
             End Select
         End Sub

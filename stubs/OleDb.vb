@@ -243,7 +243,6 @@ Namespace ixroRia.OleDb
             Dim agg As Match = Regex.Match(strAgg, "^(\w+)\s*\((.*)\)$", RegexOptions.Singleline)
             If Not agg.Success Then Throw New OleDbException("A TRANSFORM needs an aggregate such as Sum(x): " & strAgg)
             Dim strArg As String = agg.Groups(2).Value.Trim
-            If strArg = "*" Then strArg = "1"
             Dim strPivot As String = strSQL.Substring(pPivot + "PIVOT".Length).Trim
             Dim strFromWhere As String = part(pFrom) & part(pWhere)
             Using cmd As SqliteCommand = NewCommand("SELECT DISTINCT " & strPivot & " " & strFromWhere & "ORDER BY 1", intMarks, pivots)
@@ -255,8 +254,6 @@ Namespace ixroRia.OleDb
             For i As Integer = 0 To pivots.Count - 1
                 Dim strName As String = If(IsDBNull(pivots(i)), "<>", Convert.ToString(pivots(i), CultureInfo.InvariantCulture))
                 Dim strCell As String = agg.Groups(1).Value & "(CASE WHEN " & strPivot & " IS @v" & i & " THEN " & strArg & " END)"
-                ' Count gives 0 where Access's crosstab leaves the cell empty.
-                If agg.Groups(1).Value.ToLower = "count" Then strCell = "NULLIF(" & strCell & ", 0)"
                 sb.Append(", " & strCell)
                 sb.Append(" AS """ & strName.Replace("""", """""") & """")
             Next
