@@ -289,8 +289,7 @@ Module basExcel
                                         ) As eRetCode
 
         ' On an exception the fields read so far stay filled in rinfProperty, and rc stays failed.
-        ' Category is read here but pSetBuiltinDocumentProperties never writes it. strKeyWord is
-        ' used by neither method.
+        ' strKeyWord is used by neither method.
         Dim rc As eRetCode = eRetCode.failed
 
         Try
@@ -350,6 +349,14 @@ Module basExcel
                 Else
                     If infProperty.strSubject <> "" Then
                         .BuiltinDocumentProperties("Subject").value = infProperty.strSubject
+                    End If
+                End If
+
+                If infProperty.bolSetSpace = True Then
+                    .BuiltinDocumentProperties("Category").value = infProperty.strCategory
+                Else
+                    If infProperty.strCategory <> "" Then
+                        .BuiltinDocumentProperties("Category").value = infProperty.strCategory
                     End If
                 End If
 
@@ -417,9 +424,9 @@ Module basExcel
 
     ''' <summary>
     ''' Replacements run in case order, so a combined placeholder only matches if no earlier case
-    ''' has already replaced its parts. "[日付] + [時刻]" becomes "&amp;D + &amp;T" through cases 3 and
-    ''' 4, so case 5 never sees it. "[パス] + [ファイル名]" reaches case 6 intact and becomes
-    ''' "&amp;Z\&amp;F" before case 7 runs.
+    ''' has already replaced its parts. "[日付] + [時刻]" reaches case 3 intact and becomes
+    ''' "&amp;D &amp;T" before cases 4 and 5 run. "[パス] + [ファイル名]" reaches case 6 intact
+    ''' and becomes "&amp;Z\&amp;F" before case 7 runs.
     ''' </summary>
     Public Function pGetHeaderFotterExcelTitle2Code(ByVal strIn As String) As String
 
@@ -452,18 +459,18 @@ Module basExcel
 
                 Case 3
 
-                    strWord = mMSG_日付
-                    strCode = "&D"
+                    strWord = mMSG_日付時刻
+                    strCode = "&D &T"
 
                 Case 4
 
-                    strWord = mMSG_時刻
-                    strCode = "&T"
+                    strWord = mMSG_日付
+                    strCode = "&D"
 
                 Case 5
 
-                    strWord = mMSG_日付時刻
-                    strCode = "&D &T"
+                    strWord = mMSG_時刻
+                    strCode = "&T"
 
                 Case 6
 
@@ -771,7 +778,7 @@ Module basExcel
         Try
 
             ' Errors are swallowed. If the select fails, the format is silently not applied.
-            objSh(strSelect).Select()
+            objSh.Range(strSelect).Select()
             ' NumberFormatLocal takes the format in the user's locale notation, not the English
             ' form.
             objExl.Selection.NumberFormatLocal = strFormat
@@ -893,7 +900,7 @@ Module basExcel
 
             ' Panes freeze above and left of this cell, so "B2" freezes row 1 and column A. Only
             ' ActiveWindow is changed, so objSh must be the sheet it shows.
-            objSh(strCell).Select()
+            objSh.Range(strCell).Select()
             objExl.ActiveWindow.FreezePanes = True
 
         Catch ex As Exception

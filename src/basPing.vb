@@ -45,8 +45,8 @@ Module basPing
 End Module
 
 ''' <summary>
-''' One object is shared by all threads of a sweep. Each thread pings the address that pIpAddress
-''' holds when it starts, and leaves one result file in the temp folder.
+''' One object is shared by all threads of a sweep. Each thread pings the address that it is
+''' started with (pIpAddress at Start), and leaves one result file in the temp folder.
 ''' </summary>
 Public Class clsPing
     Public pIpAddress As String = ""
@@ -58,8 +58,8 @@ Public Class clsPing
 
     Private Const mPING_TIMEOUT As Integer = 1000   ' ms
 
-    Public Sub pPing()
-        Dim strIp As String = pIpAddress
+    Public Sub pPing(ByVal rIpAddress As Object)
+        Dim strIp As String = CStr(rIpAddress)
         Dim datSt As DateTime = Now()
         Dim bolOK As Boolean = False
         Dim strErr As String = ""

@@ -54,8 +54,8 @@ Public Class frmPingMain
         '--画面の入力状況を保存
         GetSaveFormSetting(basComm.eGetSave.eSave)
 
-        '--Ipアドレスの保存
-        GetSaveLog(basComm.eGetSave.eSave)
+        '--Ipアドレスの保存(データベースに接続できず読み込んでいなければ、ログファイルはそのまま)
+        If pDBConn IsNot Nothing AndAlso pDBConn.State = ConnectionState.Open Then GetSaveLog(basComm.eGetSave.eSave)
     End Sub
 
     ''' <summary>
@@ -359,6 +359,7 @@ Public Class frmPingMain
 
             mbolStop = False
             pRetVal = PutExcel(strFile)
+            CmdStop.Visible = False
 
             '--後始末
             If Not (pRetVal = eRetCode.failed) Then
@@ -1535,13 +1536,13 @@ Public Class frmPingMain
                     'スレッド実行
                     Dim myThread As Threading.Thread = New Threading.Thread(AddressOf ipObj.pPing)
                     ' All threads share the one ipObj. pIpAddress is overwritten on the next loop
-                    ' pass, after the 50 ms sleep below.
+                    ' pass, so each thread is handed its address at Start.
                     ipObj.pIpAddress = IpToushuWk(p)
 
                     ' Foreground threads keep the process alive after the form closes, until each
                     ' ping thread ends.
                     myThread.IsBackground = False  ' TRUE 支配下、False 自立 mainフォームが消えてもバックグラウンド実行するか
-                    myThread.Start()
+                    myThread.Start(ipObj.pIpAddress)
 
                     '--ステータスバー表示
                     lblMessageStatus.Text = IpToushuWk(p).ToString & " の処理をしています."
@@ -2426,8 +2427,10 @@ Public Class frmPingMain
 
             End Try
 
-            ' Excel is shut down whether or not the export succeeded, as long as it was started.
+            ' Excel is shut down whether or not the export succeeded, as long as it was started. A
+            ' workbook left open by an error is closed unsaved first, so Quit asks nothing.
             If bolExcel Then
+                If objExcel.ActiveWorkbook IsNot Nothing Then objExcel.ActiveWorkbook.Close(False)
                 objExcel.DisplayAlerts = True
                 objExcel.ScreenUpdating = True
                 objExcel.Visible = False

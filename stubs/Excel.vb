@@ -359,12 +359,6 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(Address As String) As Range
-            Get
-                Return ToRange(Address)
-            End Get
-        End Property
-
         Private Function ToRange(v As Object) As Range
             If TypeOf v Is Range Then Return DirectCast(v, Range)
             Return FromXL(XL.Range(CStr(v)))

@@ -40,8 +40,10 @@ Public Class StartTests
     End Sub
 
     <Fact>
-    Public Sub DatabaseThatCannotOpenLeavesOnlyCloseEnabled()
+    Public Sub DatabaseThatCannotOpenLeavesOnlyCloseEnabledAndKeepsTheLog()
         Directory.CreateDirectory(Path.Combine(SettingsFolder, "ixroRia.mdb"))
+        Dim strLog As String = Path.Combine(SettingsFolder, "logping.txt")
+        File.WriteAllText(strLog, Format(Now, "yyyy/MM/dd HH:mm:ss") & vbTab & "256" & vbCrLf)
 
         Dim frm As frmPingMain = OpenForm()
         Try
@@ -55,6 +57,7 @@ Public Class StartTests
         Finally
             CloseForm(frm)
         End Try
+        Assert.EndsWith(vbTab & "256" & vbCrLf, File.ReadAllText(strLog))
     End Sub
 
 End Class

@@ -55,6 +55,25 @@ Public Class SweepTests
     End Sub
 
     <Fact>
+    Public Sub EachPingThreadPingsTheAddressItWasStartedWith()
+        ' As StartPing does: one clsPing for all threads, its address set anew before each Start.
+        Dim ipObj As New clsPing
+        Dim objThreads As New List(Of Threading.Thread)
+        Directory.CreateDirectory(ResultFolder)
+        For Each strIp As String In {"127.000.000.001", "127.000.000.002"}
+            Dim myThread As New Threading.Thread(AddressOf ipObj.pPing)
+            ipObj.pIpAddress = strIp
+            myThread.Start(ipObj.pIpAddress)
+            objThreads.Add(myThread)
+        Next
+        ipObj.pIpAddress = "127.000.000.003"
+        objThreads.ForEach(Sub(t) t.Join())
+
+        Assert.Equal({"127.000.000.001", "127.000.000.002"},
+                     Directory.GetFiles(ResultFolder).Select(Function(f) Path.GetFileName(f).Split("_"c)(0)).OrderBy(Function(f) f))
+    End Sub
+
+    <Fact>
     Public Sub StopStartsNoMorePingsAndStoresThoseStarted()
         Dim objTimer As New Timer With {.Interval = 1500}
         AddHandler objTimer.Tick, Sub()
