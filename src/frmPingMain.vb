@@ -97,7 +97,7 @@ Public Class frmPingMain
         objTimer.Interval = 100 'ms
 
         '--画面配置(Monoではフォントの自動スケールが初回のResizeの後に入るため、やり直す)
-        frmFileList_Resize(Me, EventArgs.Empty)
+        frmPingMain_Resize(Me, EventArgs.Empty)
     End Sub
 
 
@@ -170,7 +170,7 @@ Public Class frmPingMain
         End If
     End Sub
 
-    Private Sub frmFileList_Resize(sender As Object, e As EventArgs) Handles Me.Resize
+    Private Sub frmPingMain_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         Dim p As Size = Me.ClientSize
         Dim lngWidthMargin As Long
         Dim lngHeightMargin As Long
@@ -217,8 +217,8 @@ Public Class frmPingMain
     ''' </summary>
     Private Sub frmPingMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyCode = Keys.Enter Then
-            Dim SHIFTてすか As Boolean = (e.Modifiers <> Keys.Shift)
-            Me.SelectNextControl(Me.ActiveControl, SHIFTてすか, True, True, True)
+            Dim bolForward As Boolean = (e.Modifiers <> Keys.Shift)
+            Me.SelectNextControl(Me.ActiveControl, bolForward, True, True, True)
             e.Handled = True
         End If
     End Sub
@@ -1460,7 +1460,7 @@ Public Class frmPingMain
     '----------------------------------------------------------------
     Private Sub StartPing()
         Dim dateSt As DateTime = Now()
-        Dim IpToushuWk As String() = Nothing
+        Dim IpAllWk As String() = Nothing
         Dim IpWk As String = ""
         Dim p As Integer = 0
         Dim q As Integer = 0
@@ -1472,10 +1472,10 @@ Public Class frmPingMain
         Dim strErr As String = ""
         Dim strLogMessage As String = ""
         Dim ipObj As clsPing = New clsPing
-        Dim zz As Integer = 0
+        Dim intStartCnt As Integer = 0
         ' The thread limit comes from the text box on every pass. An empty box reads as 0.
         Dim intMaxThread As Integer = pIn2Number(TxtThreadNum.Text)
-        Dim zc As Integer = 0
+        Dim intWaitCnt As Integer = 0
         ' Ping threads leave their result files under this temp folder. MDBInSertLog imports and
         ' deletes them after the pass.
         Dim strPath As String = pAdd_PathFileNet(pGetPath2Temp(), "ixroria")
@@ -1493,13 +1493,13 @@ Public Class frmPingMain
         Try
             SyncLock ipObj
                 '--全Ipアドレスの整形
-                ReDim IpToushuWk(gYMax)
+                ReDim IpAllWk(gYMax)
                 For p = 0 To lstIp.Items.Count - 1
                     For q = 0 To 255
                         gY += 1 '--0～(lstIp.Items.Count * 256) - 1
                         ' Each address is three dotted parts from lstIp plus a zero-padded last
                         ' part from 000 to 255.
-                        IpToushuWk(gY) = lstIp.Items(p) & "." & q.ToString("000")
+                        IpAllWk(gY) = lstIp.Items(p) & "." & q.ToString("000")
                     Next
                 Next
 
@@ -1524,11 +1524,11 @@ Public Class frmPingMain
                         ' Each wait step is 20 ms. The status text and DoEvents run every 100
                         ' steps, about every 2 seconds, so the form keeps repainting while the
                         ' loop waits for threads to finish.
-                        zc += 1
+                        intWaitCnt += 1
                         Threading.Thread.Sleep(20)
-                        If zc Mod 100 = 0 Then
+                        If intWaitCnt Mod 100 = 0 Then
                             '検索処理中...
-                            lblMessageStatus.Text = IpToushuWk(p).ToString & " の処理をしています."
+                            lblMessageStatus.Text = IpAllWk(p).ToString & " の処理をしています."
                             Application.DoEvents()
                         End If
                     End While
@@ -1537,7 +1537,7 @@ Public Class frmPingMain
                     Dim myThread As Threading.Thread = New Threading.Thread(AddressOf ipObj.pPing)
                     ' All threads share the one ipObj. pIpAddress is overwritten on the next loop
                     ' pass, so each thread is handed its address at Start.
-                    ipObj.pIpAddress = IpToushuWk(p)
+                    ipObj.pIpAddress = IpAllWk(p)
 
                     ' Foreground threads keep the process alive after the form closes, until each
                     ' ping thread ends.
@@ -1545,18 +1545,18 @@ Public Class frmPingMain
                     myThread.Start(ipObj.pIpAddress)
 
                     '--ステータスバー表示
-                    lblMessageStatus.Text = IpToushuWk(p).ToString & " の処理をしています."
+                    lblMessageStatus.Text = IpAllWk(p).ToString & " の処理をしています."
                     Application.DoEvents()
 
                     '--次のIpアドレスの処理へ少し時間を開ける
                     Threading.Thread.Sleep(50)
-                    ' zz counts threads started. A stopped pass logs only the addresses actually
-                    ' started.
-                    zz += 1
+                    ' intStartCnt counts threads started. A stopped pass logs only the addresses
+                    ' actually started.
+                    intStartCnt += 1
                 Next
 
                 '--スレッド終了待ち
-                If zz > 0 Then
+                If intStartCnt > 0 Then
                     lblMessageStatus.Text = ""
                     objProgressBar.Value = 0
                     ' This loop stops after 60 seconds even if threads are still running. Their
@@ -1617,7 +1617,7 @@ Public Class frmPingMain
         End If
 
         '--ログ出力
-        strLogMessage = Format(dateSt, "yyyy/MM/dd HH:mm:ss") + vbTab + zz.ToString
+        strLogMessage = Format(dateSt, "yyyy/MM/dd HH:mm:ss") + vbTab + intStartCnt.ToString
         ' Log lines are date, a tab, then the thread count. GetSaveLog reloads only lines in this
         ' exact two-field form.
         LstLog.Items.Add(strLogMessage)
@@ -1731,12 +1731,12 @@ Public Class frmPingMain
         Dim strMsg As String = ""
 
         Dim strFiles As String()
-        Dim zz As Integer = 0
+        Dim intCnt As Integer = 0
         Dim objFileStr As StreamReader = Nothing
         Dim strLine As String = ""
-        Dim p As Integer = 0
+        Dim intPos As Integer = 0
         Dim strKey As String = ""
-        Dim q As Double = 0
+        Dim dblValue As Double = 0
         Dim strValue As String = ""
         Dim bolValue As Boolean = False
         Dim strIpAddress As String = ""
@@ -1781,15 +1781,15 @@ Public Class frmPingMain
                 Application.DoEvents()
 
                 '--ファイル数分繰り返し、登録、ファイル削除
-                For zz = 0 To strFiles.Length - 1
+                For intCnt = 0 To strFiles.Length - 1
                     '--ファイル内容読込
                     bolIpAddress = False
-                    objProgressBar.Value = zz
-                    If zz Mod 10 = 0 Then
+                    objProgressBar.Value = intCnt
+                    If intCnt Mod 10 = 0 Then
                         Application.DoEvents()
                     End If
 
-                    objFileStr = New StreamReader(strFiles(zz), System.Text.Encoding.GetEncoding("Shift-JIS"))
+                    objFileStr = New StreamReader(strFiles(intCnt), System.Text.Encoding.GetEncoding("Shift-JIS"))
                     Do
                         strLine = objFileStr.ReadLine()
                         If strLine = "" Then
@@ -1797,13 +1797,13 @@ Public Class frmPingMain
                         Else
                             ' Only the first colon splits key from value, so values that contain
                             ' colons stay whole.
-                            p = InStr(strLine, ":")
-                            If p > 0 Then
+                            intPos = InStr(strLine, ":")
+                            If intPos > 0 Then
                                 'Key:Value -> Key + :
-                                strKey = Mid(strLine, 1, p)
+                                strKey = Mid(strLine, 1, intPos)
 
                                 'Key:Value -> Value 
-                                strValue = Mid(strLine, p + 1)
+                                strValue = Mid(strLine, intPos + 1)
 
                                 '文字列->Boolean
                                 If UCase(strValue) = "TRUE" Then
@@ -1812,7 +1812,7 @@ Public Class frmPingMain
                                     bolValue = False
                                 End If
 
-                                q = pIn2Number(strValue)
+                                dblValue = pIn2Number(strValue)
 
                                 '--キーワード毎処理
                                 Select Case strKey
@@ -1942,7 +1942,7 @@ Public Class frmPingMain
 
                     End If
                     '--ファイル削除
-                    Call pFileDelete(strFiles(zz), "")
+                    Call pFileDelete(strFiles(intCnt), "")
 
                 Next
             End If
