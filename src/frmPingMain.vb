@@ -1378,8 +1378,8 @@ Public Class frmPingMain
                 objFileStw.WriteLine("HHSTART:" & Me.TxtHHStart.Text)
                 objFileStw.WriteLine("HHEND:" & Me.TxtHHEnd.Text)
                 objFileStw.WriteLine("CHKLOGYMDHH:" & Me.ChkLogYMDHH.Checked.ToString)
-                objFileStw.WriteLine("TIMEPREV:" & lblTimePrev.Text.ToString)
-                objFileStw.WriteLine("TRUNTIMENUM:" & lblTimeNum.Text.ToString)
+                objFileStw.WriteLine("TIMEPREV:" & lblTimePrev.Text)
+                objFileStw.WriteLine("TRUNTIMENUM:" & lblTimeNum.Text)
                 '--後処理
                 objFileStw.Close()
 
@@ -1528,7 +1528,7 @@ Public Class frmPingMain
                         Threading.Thread.Sleep(20)
                         If intWaitCnt Mod 100 = 0 Then
                             '検索処理中...
-                            lblMessageStatus.Text = IpAllWk(p).ToString & " の処理をしています."
+                            lblMessageStatus.Text = IpAllWk(p) & " の処理をしています."
                             Application.DoEvents()
                         End If
                     End While
@@ -1545,7 +1545,7 @@ Public Class frmPingMain
                     myThread.Start(ipObj.pIpAddress)
 
                     '--ステータスバー表示
-                    lblMessageStatus.Text = IpAllWk(p).ToString & " の処理をしています."
+                    lblMessageStatus.Text = IpAllWk(p) & " の処理をしています."
                     Application.DoEvents()
 
                     '--次のIpアドレスの処理へ少し時間を開ける
@@ -1608,7 +1608,7 @@ Public Class frmPingMain
             ' left unchanged and the label shows 180.
             If pIn2Number(lblTimeNum.Text) > 180 Then
                 '--３時間以上なら変える必要なし
-                lblTimeNum.Text = CStr(180)
+                lblTimeNum.Text = "180"
             Else
                 '--時間倍率
                 TxtIntervalNum.Text = CStr(CDbl(lblTimeNum.Text) * 2)
@@ -2361,7 +2361,7 @@ Public Class frmPingMain
                         ' Headers are written while handling the first grid row. The caller
                         ' exports only when the grid has rows, so this always runs.
                         If ppIp = 0 Then
-                            objExcelSheet.Cells(ppIp + 1, ppFields).value = pIn2String(objGrid.Columns(ppFields - 1).HeaderText.ToString, False, "")
+                            objExcelSheet.Cells(ppIp + 1, ppFields).value = pIn2String(objGrid.Columns(ppFields - 1).HeaderText, False, "")
                         End If
 
                         arrWkRow(ppFields - 1) = objGrid.Item(ppFields - 1, ppIp).Value
