@@ -58,8 +58,8 @@ Public Class clsPing
 
     Private Const mPING_TIMEOUT As Integer = 1000   ' ms
 
-    Public Sub pPing(ByVal rIpAddress As Object)
-        Dim strIp As String = CStr(rIpAddress)
+    Public Sub pPing(ByVal objIpAddress As Object)
+        Dim strIp As String = CStr(objIpAddress)
         Dim datSt As DateTime = Now()
         Dim bolOK As Boolean = False
         Dim strErr As String = ""
